@@ -1,0 +1,20 @@
+Imports System
+Imports System.Runtime.InteropServices
+
+
+Namespace Corel.Interop.VGCore
+
+	''' <summary>
+	''' The centre values are both edges combined: 1 Or 2 = 3, and 4 Or 8 = 12.
+	''' </summary>
+	<TypeIdentifier("95E23C91-BC5A-49F3-8CD1-1FC515597048", "Corel.Interop.VGCore.cdrAlignType")>
+	Public Enum cdrAlignType
+		cdrAlignLeft = 1
+		cdrAlignRight = 2
+		cdrAlignHCenter = 3
+		cdrAlignTop = 4
+		cdrAlignBottom = 8
+		cdrAlignVCenter = 12
+	End Enum
+
+End Namespace
