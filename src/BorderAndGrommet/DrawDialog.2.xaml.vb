@@ -354,11 +354,12 @@ Partial Public Class DrawDialog
                                      End Function)
             ElseIf runPagePreview Then
                 Me.Dispatcher.Invoke(Function()
-                                         showpreview(False)
+                                         showpreview(True)
                                          Return True
                                      End Function)
             Else
                 Me.Dispatcher.Invoke(Function()
+                                         setSelectionReady()
                                          showpreview(False)
                                          Return True
                                      End Function)

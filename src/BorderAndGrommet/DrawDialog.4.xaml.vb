@@ -109,6 +109,20 @@ Partial Public Class DrawDialog
     End Function
 
     ''' <summary>
+    ''' Like the plain border, with each band filled with the picked colour. The colour goes into the
+    ''' document's palette under its name, where loadSavedFileInfo finds it again.
+    ''' </summary>
+    Public Function createColorborder(unitAwareborderSize As Double)
+        createNoneborder(unitAwareborderSize)
+
+        CorelDraw.ActiveDocument.Palette.AddColor(myNewColor)
+        CorelDraw.ActiveLayer.Shapes.All.ApplyUniformFill(myNewColor)
+
+        Return True
+
+    End Function
+
+    ''' <summary>
     ''' Fills the border by taking a thin strip at each page edge and corner, stretching it out to
     ''' the border width, and mirroring it outward.
     ''' </summary>
@@ -379,13 +393,13 @@ Partial Public Class DrawDialog
     ''' Builds one grommet mark on the grommet layer and returns it as a named group.
     ''' </summary>
     Public Function createGrommet(G_size As Double)
-        Dim GG As CorelDRAW.Shape
-        Dim G_margin As CorelDRAW.Shape
-        Dim hole As CorelDRAW.Shape
-        Dim Gline As CorelDRAW.Shape
-        Dim vcutA As CorelDRAW.Shape
-        Dim cross As CorelDRAW.Shape
-        Dim finalGrommet As CorelDRAW.Shape
+        Dim GG As VGCore.Shape
+        Dim G_margin As VGCore.Shape
+        Dim hole As VGCore.Shape
+        Dim Gline As VGCore.Shape
+        Dim vcutA As VGCore.Shape
+        Dim cross As VGCore.Shape
+        Dim finalGrommet As VGCore.Shape
         Dim layerFound As Boolean = False
 
         ' An existing grommet layer is reused, otherwise one is created.

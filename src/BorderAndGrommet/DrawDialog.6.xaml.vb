@@ -18,7 +18,7 @@ Partial Public Class DrawDialog
     ''' </summary>
     Public Function resetToPresets()
 
-        If CorelDraw.ActivePage.Layers(Border_and_Grommet_title(3)).Properties("pageProcessed", 1) Then
+        If CorelDraw.ActivePage.Layers(Border_and_Grommet_title(3)) IsNot Nothing AndAlso CorelDraw.ActivePage.Layers(Border_and_Grommet_title(3)).Properties("pageProcessed", 1) Then
 
             If CorelDraw.ActivePage.Layers(Border_and_Grommet_title(3)).Properties("actualPageSizeWidth", 1) Then
                 actualPageSizeWidth = CorelDraw.ActivePage.Layers(Border_and_Grommet_title(3)).Properties("actualPageSizeWidth", 1)
@@ -253,8 +253,8 @@ Partial Public Class DrawDialog
         '##################################################################################
         GridDialog.Cursor = System.Windows.Input.Cursors.Wait
         Dim isThereABorderAlreadyCreated As Boolean = False
-        Dim borderShape As Corel.Interop.CorelDRAW.Shape
-        Dim grommetShape As Corel.Interop.CorelDRAW.Shape
+        Dim borderShape As Corel.Interop.VGCore.Shape
+        Dim grommetShape As Corel.Interop.VGCore.Shape
 
 
 
@@ -331,7 +331,7 @@ Partial Public Class DrawDialog
                 ' The selection becomes a new document whose page is centred on and sized to the
                 ' grouped shapes; the group is undone once the page is sized.
                 currentActiveSelection.CreateDocumentFrom(False)
-                Dim newGroup As Corel.Interop.CorelDRAW.Shape
+                Dim newGroup As Corel.Interop.VGCore.Shape
                 newGroup = CorelDraw.ActivePage.Shapes.All.Group
                 newGroup.CreateSelection()
 

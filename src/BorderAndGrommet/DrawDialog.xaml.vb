@@ -51,7 +51,7 @@ Partial Public Class DrawDialog
     Public numGrommetsHorizontal As Integer
     Public marginFromPageValid As Boolean = True
     Public maxMarginValue As Double = 0.01
-    Private currentActiveSelection As Corel.Interop.CorelDRAW.ShapeRange
+    Private currentActiveSelection As Corel.Interop.VGCore.ShapeRange
     Public currentActiveSelectionLeft As Double = 0
     Public currentActiveSelectionTop As Double = 0
     Public currentActiveSelectionRight As Double = 0
@@ -432,79 +432,6 @@ Partial Public Class DrawDialog
 
         Return True
     End Function
-
-    Friend WithEvents [Me] As DrawDialog
-    Friend WithEvents GridDialog As Global.System.Windows.Controls.Grid
-    Friend WithEvents previewContainer As Global.System.Windows.Controls.Grid
-    Friend WithEvents previewDisplay As Global.System.Windows.Controls.Label
-    Friend WithEvents borderContainer As Global.System.Windows.Controls.Grid
-    Friend WithEvents borderLeft As Global.System.Windows.Controls.Grid
-    Friend WithEvents borderLeftImageHolder As Global.System.Windows.Controls.Image
-    Friend WithEvents borderRight As Global.System.Windows.Controls.Grid
-    Friend WithEvents borderRightImageHolder As Global.System.Windows.Controls.Image
-    Friend WithEvents borderTop As Global.System.Windows.Controls.Grid
-    Friend WithEvents borderTopImageHolder As Global.System.Windows.Controls.Image
-    Friend WithEvents borderBottom As Global.System.Windows.Controls.Grid
-    Friend WithEvents borderBottomImageHolder As Global.System.Windows.Controls.Image
-    Friend WithEvents borderTopLeft As Global.System.Windows.Controls.Grid
-    Friend WithEvents borderTopLeftImageHolder As Global.System.Windows.Controls.Image
-    Friend WithEvents borderTopRight As Global.System.Windows.Controls.Grid
-    Friend WithEvents borderTopRightImageHolder As Global.System.Windows.Controls.Image
-    Friend WithEvents borderBottomLeft As Global.System.Windows.Controls.Grid
-    Friend WithEvents borderBottomLeftImageHolder As Global.System.Windows.Controls.Image
-    Friend WithEvents borderBottomRight As Global.System.Windows.Controls.Grid
-    Friend WithEvents borderBottomRightImageHolder As Global.System.Windows.Controls.Image
-    Friend WithEvents borderOutline As Global.System.Windows.Shapes.Rectangle
-    Friend WithEvents previewImageContainer As Global.System.Windows.Controls.Grid
-    Friend WithEvents previewImageHolder As Global.System.Windows.Controls.Image
-    Friend WithEvents grommetsHolder As Global.System.Windows.Controls.Grid
-    Friend WithEvents grommetsLeftHolder As Global.System.Windows.Controls.Canvas
-    Friend WithEvents grommetsRightHolder As Global.System.Windows.Controls.Canvas
-    Friend WithEvents grommetsTopHolder As Global.System.Windows.Controls.Canvas
-    Friend WithEvents grommetsBottomHolder As Global.System.Windows.Controls.Canvas
-    Friend WithEvents grommetsCornerTopLeftHolder As Global.System.Windows.Controls.Canvas
-    Friend WithEvents grommetsCornerTopRightHolder As Global.System.Windows.Controls.Canvas
-    Friend WithEvents grommetsCornerBottomLeftHolder As Global.System.Windows.Controls.Canvas
-    Friend WithEvents grommetsCornerBottomRightHolder As Global.System.Windows.Controls.Canvas
-    Friend WithEvents loadProgressIndicators As Global.System.Windows.Controls.Grid
-    Friend WithEvents loadProgressBar As Global.System.Windows.Controls.ProgressBar
-    Friend WithEvents sourceAreaLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents sourceAreaSelectionRadio As Global.System.Windows.Controls.RadioButton
-    Friend WithEvents sourceAreaPageRadio As Global.System.Windows.Controls.RadioButton
-    Friend WithEvents borderLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents EnableBorder As Global.System.Windows.Controls.CheckBox
-    Friend WithEvents typeLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents sizeLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents borderSize As Global.System.Windows.Controls.TextBox
-    Friend WithEvents borderSizeUnits As Global.System.Windows.Controls.Label
-    Friend WithEvents borderTypeComboBox As Global.System.Windows.Controls.ComboBox
-    Friend WithEvents grommetLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents EnableGrommets As Global.System.Windows.Controls.CheckBox
-    Friend WithEvents grommetsInBorder As Global.System.Windows.Controls.CheckBox
-    Friend WithEvents grommetsSizeLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents grommetSize As Global.System.Windows.Controls.TextBox
-    Friend WithEvents grommetSizeUnits As Global.System.Windows.Controls.Label
-    Friend WithEvents grommetsMarginLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents marginFromPage As Global.System.Windows.Controls.TextBox
-    Friend WithEvents marginFromPageUnits As Global.System.Windows.Controls.Label
-    Friend WithEvents placmentLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents grommetsInCorners As Global.System.Windows.Controls.Button
-    Friend WithEvents grommetsInTop As Global.System.Windows.Controls.Button
-    Friend WithEvents grommetsInBottom As Global.System.Windows.Controls.Button
-    Friend WithEvents grommetsInLeft As Global.System.Windows.Controls.Button
-    Friend WithEvents grommetsInRight As Global.System.Windows.Controls.Button
-    Friend WithEvents grommetsPerSideRadio As Global.System.Windows.Controls.RadioButton
-    Friend WithEvents grommetsSpacingRadio As Global.System.Windows.Controls.RadioButton
-    Friend WithEvents grommetSpacingVertical As Global.System.Windows.Controls.TextBox
-    Friend WithEvents grommetSpacingHorizontal As Global.System.Windows.Controls.TextBox
-    Friend WithEvents grommetSpacingVerticalLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents grommetSpacingHorizontalLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents grommetSpacingVerticalUnits As Global.System.Windows.Controls.Label
-    Friend WithEvents grommetSpacingHorizontalUnits As Global.System.Windows.Controls.Label
-    Friend WithEvents numOfGrommetsVertical As Global.System.Windows.Controls.TextBox
-    Friend WithEvents numOfGrommetsHorizontal As Global.System.Windows.Controls.TextBox
-    Friend WithEvents numOfGrommetsVerticalLabel As Global.System.Windows.Controls.Label
-    Friend WithEvents numOfGrommetsHorizontalLabel As Global.System.Windows.Controls.Label
 
 End Class
 

@@ -1,3 +1,4 @@
+' Stand-in for the host's interop library: declaration copied from the add-on's embedded types.
 Imports System
 Imports System.Runtime.InteropServices
 
@@ -8,7 +9,6 @@ Namespace Corel.Interop.VGCore
 	''' 0 is None, 1 to 3 align and 4 to 7 distribute. The numbers go to the application unchanged,
 	''' so they must not be renumbered.
 	''' </summary>
-	<TypeIdentifier("95E23C91-BC5A-49F3-8CD1-1FC515597048", "Corel.Interop.VGCore.cdrAlignDistributeH")>
 	Public Enum cdrAlignDistributeH
 		cdrAlignDistributeHNone = 0
 		cdrAlignDistributeHAlignRight = 1

@@ -1,3 +1,4 @@
+' Stand-in for the host's interop library: declaration copied from the add-on's embedded types.
 Imports System
 Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.ComTypes
@@ -9,7 +10,6 @@ Namespace Corel.Interop.VGCore
 	''' Represents a collection of Shape objects
 	''' </summary>
 	<ComImport()>
-	<TypeIdentifier()>
 	<Guid("B058005E-9AA4-44FD-9547-4F91EB757AC4")>
 	Public Interface IVGShapeRange
 		Inherits System.Collections.IEnumerable

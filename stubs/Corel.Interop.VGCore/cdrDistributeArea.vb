@@ -1,3 +1,4 @@
+' Stand-in for the host's interop library: declaration copied from the add-on's embedded types.
 Imports System
 Imports System.Runtime.InteropServices
 
@@ -7,7 +8,6 @@ Namespace Corel.Interop.VGCore
 	''' <summary>
 	''' ToSelection (0) is the value AlignAndDistribute uses when DistributeArea is omitted.
 	''' </summary>
-	<TypeIdentifier("95E23C91-BC5A-49F3-8CD1-1FC515597048", "Corel.Interop.VGCore.cdrDistributeArea")>
 	Public Enum cdrDistributeArea
 		cdrDistributeToSelection = 0
 		cdrDistributeToPage = 1

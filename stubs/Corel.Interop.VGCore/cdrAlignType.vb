@@ -1,3 +1,4 @@
+' Stand-in for the host's interop library: declaration copied from the add-on's embedded types.
 Imports System
 Imports System.Runtime.InteropServices
 
@@ -7,7 +8,6 @@ Namespace Corel.Interop.VGCore
 	''' <summary>
 	''' The centre values are both edges combined: 1 Or 2 = 3, and 4 Or 8 = 12.
 	''' </summary>
-	<TypeIdentifier("95E23C91-BC5A-49F3-8CD1-1FC515597048", "Corel.Interop.VGCore.cdrAlignType")>
 	Public Enum cdrAlignType
 		cdrAlignLeft = 1
 		cdrAlignRight = 2

@@ -1,3 +1,4 @@
+' Stand-in for the host's interop library: declaration copied from the add-on's embedded types.
 Imports System
 Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.ComTypes
@@ -10,7 +11,6 @@ Namespace Corel.Interop.VGCore
 	''' </summary>
 	<ComImport()>
 	<Guid("B0580040-9AA4-44FD-9547-4F91EB757AC4")>
-	<TypeIdentifier()>
 	Public Interface IVGLayer
 		<DispId(1610743810)>
 		Property Name() As <MarshalAs(UnmanagedType.BStr)> String

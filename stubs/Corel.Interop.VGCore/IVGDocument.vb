@@ -1,3 +1,4 @@
+' Stand-in for the host's interop library: declaration copied from the add-on's embedded types.
 Imports System
 Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.ComTypes
@@ -9,7 +10,6 @@ Namespace Corel.Interop.VGCore
 	''' Represents a Document object
 	''' </summary>
 	<ComImport()>
-	<TypeIdentifier()>
 	<System.Reflection.DefaultMember("Name")>
 	<Guid("B0580024-9AA4-44FD-9547-4F91EB757AC4")>
 	Public Interface IVGDocument

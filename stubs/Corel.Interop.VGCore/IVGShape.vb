@@ -1,3 +1,4 @@
+' Stand-in for the host's interop library: declaration copied from the add-on's embedded types.
 Imports System
 Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.ComTypes
@@ -9,7 +10,6 @@ Namespace Corel.Interop.VGCore
 	''' Represents a Shape object
 	''' </summary>
 	<ComImport()>
-	<TypeIdentifier()>
 	<Guid("B058005D-9AA4-44FD-9547-4F91EB757AC4")>
 	Public Interface IVGShape
 		<DispId(1610743812)>
@@ -90,13 +90,13 @@ Namespace Corel.Interop.VGCore
 		Sub CreateSelection()
 
 		''' <summary>
-		''' Parameters is passed ByRef as a SAFEARRAY of VARIANTs. It must be an Object() array, and
-		''' the variable may hold a different array after the call. The result is also a VARIANT.
+		''' Parameters are passed as loose arguments, such as the four edges of the crop rectangle,
+		''' and arrive as one Object() array. The result is a VARIANT.
 		''' </summary>
 		<DispId(1610743942)>
 		Function CustomCommand(<[In](), MarshalAs(UnmanagedType.BStr)> ByVal ComponentID As String,
 							   <[In](), MarshalAs(UnmanagedType.BStr)> ByVal CommandID As String,
-							   <[In](), MarshalAs(UnmanagedType.SafeArray, SafeArraySubType:=VarEnum.VT_VARIANT)> ByRef Parameters As Object()) As <MarshalAs(UnmanagedType.Struct)> Object
+							   <[In]()> ByVal ParamArray Parameters As Object()) As <MarshalAs(UnmanagedType.Struct)> Object
 
 		''' <summary>
 		''' Type is a cdrAlignType bit pattern; the centre values are the two edges combined.

@@ -1,10 +1,10 @@
+' Stand-in for the host's interop library: declaration copied from the add-on's embedded types.
 Imports System
 Imports System.Runtime.InteropServices
 
 
 Namespace Corel.Interop.VGCore
 
-	<TypeIdentifier("95E23C91-BC5A-49F3-8CD1-1FC515597048", "Corel.Interop.VGCore.cdrCompressionType")>
 	Public Enum cdrCompressionType
 		cdrCompressionNone = 0
 		cdrCompressionLZW = 1

@@ -1,3 +1,4 @@
+' Stand-in for the host's interop library: declaration copied from the add-on's embedded types.
 Imports System
 Imports System.Runtime.InteropServices
 
@@ -8,7 +9,6 @@ Namespace Corel.Interop.VGCore
 	''' Top is 1 and Bottom is 2, while the horizontal enum has Right at 1 and Left at 2. Mapping
 	''' one axis onto the other by value is therefore not symmetric.
 	''' </summary>
-	<TypeIdentifier("95E23C91-BC5A-49F3-8CD1-1FC515597048", "Corel.Interop.VGCore.cdrAlignDistributeV")>
 	Public Enum cdrAlignDistributeV
 		cdrAlignDistributeVNone = 0
 		cdrAlignDistributeVAlignTop = 1
