@@ -42,7 +42,7 @@ Public Class AddonDataSource
     Public Event PropertyChanged(ByVal sender As Object, ByVal e As PropertyChangedEventArgs) Implements INotifyPropertyChanged.PropertyChanged
 
     Public Sub NotifyPropertyChanged(ByVal strProperty As String)
-        m_AppProxy.UpdateListeners("Enableborder")
+        m_AppProxy.UpdateListeners(strProperty)
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs(strProperty))
     End Sub
 

@@ -264,9 +264,9 @@ Namespace Corel.Interop.VGCore
         ''' Each group is replaced by its members, which become the selection.
         ''' </summary>
         Public Sub Ungroup() Implements IVGShape.Ungroup
-            Dim doc = Document
+            Dim doc = Document, shapes = Members()
             doc.Selection.Clear()
-            For Each s In Members()
+            For Each s In shapes
                 If s.Children Is Nothing Then
                     doc.Selection.Add(s)
                     Continue For
