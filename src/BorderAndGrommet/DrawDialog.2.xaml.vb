@@ -50,7 +50,7 @@ Partial Public Class DrawDialog
             borderSizeIN = CorelDraw.ConvertUnits(borderSizeUU, documentUnit, Corel.Interop.VGCore.cdrUnit.cdrInch)
         End If
         '---------------------------------------------------------------------------------------
-        If (CorelDraw.ActivePage.Layers(Border_and_Grommet_title.Item(3)).Properties.Item("actualPageSizeWidth", 1) And CorelDraw.ActivePage.Layers(Border_and_Grommet_title.Item(3)).Properties.Item("actualPageSizeHeight", 1)) Then
+        If (CorelDraw.ActivePage.Layers(Border_and_Grommet_title.Item(3)).Properties.Item("actualPageSizeWidth", 1) AndAlso CorelDraw.ActivePage.Layers(Border_and_Grommet_title.Item(3)).Properties.Item("actualPageSizeHeight", 1)) Then
             If ((CorelDraw.ActivePage.Layers(Border_and_Grommet_title.Item(3)).Properties.Item("stretchedPageSizeHeight", 1) = CorelDraw.ActivePage.SizeHeight) And (CorelDraw.ActivePage.Layers(Border_and_Grommet_title.Item(3)).Properties.Item("stretchedPageSizeWidth", 1) = CorelDraw.ActivePage.SizeWidth)) Then
 
                 actualPageSizeWidth = CorelDraw.ConvertUnits(actualPageSizeWidthUU, Corel.Interop.VGCore.cdrUnit.cdrInch, CorelDraw.ActiveDocument.Rulers.VUnits)
