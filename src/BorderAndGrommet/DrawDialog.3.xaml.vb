@@ -435,10 +435,9 @@ Partial Public Class DrawDialog
             End If
 
             If Regex.Match(textData.Text, "\d").Success Then
-                ' The class [^-?\d] keeps digits, minus signs and question marks and drops
-                ' everything else. Assigning Text moves the caret to the start, so it is put back
-                ' at the end.
-                textData.Text = Integer.Parse(Regex.Replace(textData.Text, "[^-?\d]", ""))
+                ' The class [^\d] keeps the digits and drops everything else. Assigning Text moves
+                ' the caret to the start, so it is put back at the end.
+                textData.Text = Integer.Parse(Regex.Replace(textData.Text, "[^\d]", ""))
                 textData.[Select](textData.Text.Length, 0)
 
                 ' At least two grommets are required because the marker spacing divides by the

@@ -78,6 +78,8 @@ Partial Public Class DrawDialog
                 CorelDraw.ActiveSelection.AlignAndDistribute(cdrAlignDistributeH.cdrAlignDistributeHDistributeCenter, cdrAlignDistributeV.cdrAlignDistributeVNone, cdrAlignShapesTo.cdrAlignShapesToLastSelected, cdrDistributeArea.cdrDistributeToSelection, False, cdrTextAlignOrigin.cdrTextAlignBoundingBox, 0.0, 0.0)
             Else
                 'Creating top right grommet
+                ' Only this row's two ends are selected, so no earlier row is distributed with them.
+                GromCopy0.CreateSelection()
                 GromCopy1 = GromCopy0.Duplicate
                 GromCopy1.CenterX = CorelDraw.ActivePage.SizeWidth - Margin
                 GromCopy1.CenterY = CorelDraw.ActivePage.SizeHeight - Margin
@@ -110,6 +112,8 @@ Partial Public Class DrawDialog
                 CorelDraw.ActiveSelection.AlignAndDistribute(cdrAlignDistributeH.cdrAlignDistributeHNone, cdrAlignDistributeV.cdrAlignDistributeVDistributeCenter, cdrAlignShapesTo.cdrAlignShapesToLastSelected, cdrDistributeArea.cdrDistributeToSelection, False, cdrTextAlignOrigin.cdrTextAlignBoundingBox, 0.0, 0.0)
             Else
                 'Creating left grommet
+                ' Only this row's two ends are selected, so no earlier row is distributed with them.
+                GromCopy0.CreateSelection()
                 GromCopy1 = GromCopy0.Duplicate
                 GromCopy1.CenterX = Margin
                 GromCopy1.CenterY = CorelDraw.ActivePage.SizeHeight - Margin
@@ -139,6 +143,8 @@ Partial Public Class DrawDialog
                 CorelDraw.ActiveSelection.AlignAndDistribute(cdrAlignDistributeH.cdrAlignDistributeHNone, cdrAlignDistributeV.cdrAlignDistributeVDistributeCenter, cdrAlignShapesTo.cdrAlignShapesToLastSelected, cdrDistributeArea.cdrDistributeToSelection, False, cdrTextAlignOrigin.cdrTextAlignBoundingBox, 0.0, 0.0)
             Else
                 'Creating right grommet
+                ' Only this row's two ends are selected, so no earlier row is distributed with them.
+                GromCopy0.CreateSelection()
                 GromCopy1 = GromCopy0.Duplicate ' make a copy of the grommet
                 GromCopy1.CenterX = CorelDraw.ActivePage.SizeWidth - Margin
                 GromCopy1.CenterY = CorelDraw.ActivePage.SizeHeight - Margin

@@ -366,8 +366,13 @@ Partial Public Class DrawDialog
 
         If grommetsPerSideRadio.IsChecked Then
 
+            ' An emptied count box is not read as a number; validateAll sets the OK state for it.
+            If Not (IsNumeric(numOfGrommetsVertical.Text) And IsNumeric(numOfGrommetsHorizontal.Text)) Then
+                validateAll()
+                Return False
+            End If
             ' Returns only when both counts are below 2. CInt rounds half to even, so "2.5"
-            ' becomes 2 and "3.5" becomes 4, and non-numeric text throws.
+            ' becomes 2 and "3.5" becomes 4.
             If CDbl(numOfGrommetsVertical.Text) < 2 And CDbl(numOfGrommetsHorizontal.Text) < 2 Then
                 Return False
             End If

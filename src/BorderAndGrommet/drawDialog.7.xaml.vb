@@ -25,9 +25,20 @@ Partial Public Class DrawDialog
             If (EnableGrommets.IsChecked) Then
                 'Validate all parameters when both border and grommets are enabled
 
-                If (validateDecimalNumber(grommetSize, True) And borderSize.Text > 0 And
+                ' The border size is compared with zero only once it has passed as a number.
+                If (validateDecimalNumber(grommetSize, True) And
                 validateDecimalNumber(marginFromPage, False) And PersideSpacingValid() _
-                   And validateDecimalNumber(borderSize, False)) Then
+                   And validateDecimalNumber(borderSize, False) AndAlso borderSize.Text > 0) Then
+
+                    ' As with grommets alone, a margin out of range blocks OK.
+                    If Not marginFromPageValid Then
+                        DataSource.enableDisableOKBt(False)
+                        marginFromPage.BorderBrush = Brushes.Red
+                        marginFromPage.Foreground = Brushes.Red
+
+                        Return False
+                    End If
+
                     DataSource.enableDisableOKBt(True)
                     Return True
                 Else
@@ -38,7 +49,7 @@ Partial Public Class DrawDialog
             Else
 
                 ' The border alone needs only a valid size that is above zero.
-                If (validateDecimalNumber(borderSize, False) And borderSize.Text > 0) Then
+                If (validateDecimalNumber(borderSize, False) AndAlso borderSize.Text > 0) Then
                     DataSource.enableDisableOKBt(True)
                     Return True
                 Else
@@ -154,9 +165,11 @@ Partial Public Class DrawDialog
         grommetSpacingHorizontalLabel.Visibility = Visibility.Visible
         grommetSpacingHorizontalUnits.Visibility = Visibility.Visible
 
-        ' Unlike per-side mode, the preview is redrawn here without first validating the boxes,
-        ' and the OK state is not recomputed.
+        ' Unlike per-side mode, the preview is redrawn here without first validating the boxes.
+        ' The OK state is refreshed either way.
         updateGrommets("grommetsSpacingRadioFunction")
+
+        turnOKOnOff()
 
         Return True
     End Function
@@ -254,10 +267,9 @@ Partial Public Class DrawDialog
 
         Else
 
-            ' tempResult is an Integer, so this quotient is rounded to the nearest whole number,
-            ' with halves going to the even number. For example, 37 / 4 = 9.25 becomes 9, and 2.5
-            ' becomes 2.
-            tempResult = distance / distanceOriginal
+            ' Only whole intervals count, so the spacing is never below the one asked for. For
+            ' example, 37 / 4 = 9.25 becomes 9, and 1.6 becomes 1.
+            tempResult = Math.Floor(distance / distanceOriginal)
 
             ' Fewer than two intervals gives no usable row, so the result is 0.
             If tempResult < 2 Then
@@ -306,25 +318,32 @@ Partial Public Class DrawDialog
     End Sub
 
     ''' <summary>
-    ''' Spacing edits redraw the preview but do not recompute the OK button state.
+    ''' Spacing edits redraw the preview, and the OK button state is recomputed. A spacing that is
+    ''' not a number above zero clears its valid flag.
     ''' </summary>
     Private Sub grommetSpacingVertical_TextChanged(sender As System.Object, e As System.Windows.Controls.TextChangedEventArgs)
         If EnableGrommets.IsChecked Then
 
             If validateDecimalNumber(grommetSpacingVertical, True) Then
                 updateGrommets("grommetSpacingVertical")
+            Else
+                spacingVerticalValid = False
             End If
+
+            turnOKOnOff()
         End If
 
     End Sub
 
     Private Sub grommetSpacingHorizontal_TextChanged(sender As System.Object, e As System.Windows.Controls.TextChangedEventArgs)
         If EnableGrommets.IsChecked Then
-            ' Passes False where the vertical spacing passes True, so the two boxes are validated
-            ' differently.
-            If validateDecimalNumber(grommetSpacingHorizontal, False) Then
+            If validateDecimalNumber(grommetSpacingHorizontal, True) Then
                 updateGrommets("grommetSpacingHorizontal")
+            Else
+                spacingHorizontalValid = False
             End If
+
+            turnOKOnOff()
         End If
     End Sub
 
