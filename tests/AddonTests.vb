@@ -8,6 +8,6 @@ Public Class AddonTests
 
         Dim addon As New CGS.Addon(app)
 
-        Assert.IsType(Of CGS.PrepAndStrechDatasourceFactory)(app.DataSourceFactories("PrepAndStretchDatasource"))
+        Assert.IsType(Of CGS.PrepAndStretchDatasourceFactory)(app.DataSourceFactories("PrepAndStretchDatasource"))
     End Sub
 End Class

@@ -14,16 +14,16 @@ Partial Public Class DrawDialog
     ''' True.
     ''' </summary>
     Public Function addGrommetMarkersVertical(target As Canvas, targetName As Ellipse(), numOfGrommets As Integer, sizeOfGrommet As Double)
-        Dim vertivalGap As Double
+        Dim verticalGap As Double
 
         If grommetsInBorder.IsChecked Then
             ' The gap puts the first marker at the top of the holder and the last one flush with
             ' its bottom. Example: height 300, margin 5, size 10 and 5 grommets give (300 - 10 -
             ' 10) / 4 = 70, so the tops are at 0, 70, 140, 210 and 280, and the last marker ends
             ' at 290, the holder height.
-            vertivalGap = (borderOutline.ActualHeight - sizeOfGrommet - (previewMarginValue * 2)) / (numOfGrommets - 1)
+            verticalGap = (borderOutline.ActualHeight - sizeOfGrommet - (previewMarginValue * 2)) / (numOfGrommets - 1)
         Else
-            vertivalGap = (previewImageHolder.ActualHeight - sizeOfGrommet - (previewMarginValue * 2)) / (numOfGrommets - 1)
+            verticalGap = (previewImageHolder.ActualHeight - sizeOfGrommet - (previewMarginValue * 2)) / (numOfGrommets - 1)
         End If
 
         For i As Integer = 0 To numOfGrommets - 1
@@ -33,7 +33,7 @@ Partial Public Class DrawDialog
             targetName(i).Height = sizeOfGrommet
             targetName(i).Width = sizeOfGrommet
             targetName(i).Visibility = Visibility.Visible
-            targetName(i).Margin = New Thickness(0, vertivalGap * i, 0, 0)
+            targetName(i).Margin = New Thickness(0, verticalGap * i, 0, 0)
             target.Children.Add(targetName(i))
         Next
 
@@ -42,14 +42,14 @@ Partial Public Class DrawDialog
 
     End Function
 
-    Public Function addGrommetMarkersHorisontal(target As Canvas, targetName As Ellipse(), numOfGrommets As Integer, sizeOfGrommet As Double)
+    Public Function addGrommetMarkersHorizontal(target As Canvas, targetName As Ellipse(), numOfGrommets As Integer, sizeOfGrommet As Double)
 
-        Dim horisontalGap As Double
+        Dim horizontalGap As Double
         If grommetsInBorder.IsChecked Then
             ' Same spacing rule as the vertical case, measured along the width.
-            horisontalGap = (borderOutline.ActualWidth - sizeOfGrommet - (previewMarginValue * 2)) / (numOfGrommets - 1)
+            horizontalGap = (borderOutline.ActualWidth - sizeOfGrommet - (previewMarginValue * 2)) / (numOfGrommets - 1)
         Else
-            horisontalGap = (previewImageHolder.ActualWidth - sizeOfGrommet - (previewMarginValue * 2)) / (numOfGrommets - 1)
+            horizontalGap = (previewImageHolder.ActualWidth - sizeOfGrommet - (previewMarginValue * 2)) / (numOfGrommets - 1)
         End If
 
 
@@ -61,7 +61,7 @@ Partial Public Class DrawDialog
             targetName(i).Width = sizeOfGrommet
             targetName(i).Visibility = Visibility.Visible
             targetName(i).VerticalAlignment = Windows.VerticalAlignment.Bottom
-            targetName(i).Margin = New Thickness(horisontalGap * i, 0, 0, 0)
+            targetName(i).Margin = New Thickness(horizontalGap * i, 0, 0, 0)
             target.Children.Add(targetName(i))
         Next
 
@@ -158,9 +158,9 @@ Partial Public Class DrawDialog
         ' Index 1 is the solid colour type. It reuses borderColorHex from the last accepted colour
         ' pick.
         If borderTypeComboBox.SelectedIndex = 1 Then
-            Dim figureBrush As BrushConverter
-            figureBrush = New BrushConverter()
-            Dim colorValue As SolidColorBrush = CType(figureBrush.ConvertFrom(borderColorHex), SolidColorBrush)
+            Dim converter As BrushConverter
+            converter = New BrushConverter()
+            Dim colorValue As SolidColorBrush = CType(converter.ConvertFrom(borderColorHex), SolidColorBrush)
             borderOutline.Fill = colorValue
         Else
             borderOutline.Fill = Nothing
@@ -373,10 +373,10 @@ Partial Public Class DrawDialog
 
                 newColor.SetName(Border_and_Grommet_title(0))
 
-                Dim figureBrush As BrushConverter
-                figureBrush = New BrushConverter()
+                Dim converter As BrushConverter
+                converter = New BrushConverter()
 
-                Dim colorValue As SolidColorBrush = CType(figureBrush.ConvertFrom(newColor.HexValue), SolidColorBrush)
+                Dim colorValue As SolidColorBrush = CType(converter.ConvertFrom(newColor.HexValue), SolidColorBrush)
                 ' Kept so that EnableBorderFunction can restore this colour when the border is
                 ' switched on again.
                 borderColorHex = newColor.HexValue

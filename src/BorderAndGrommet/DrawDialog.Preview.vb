@@ -152,9 +152,9 @@ Partial Public Class DrawDialog
         startPreviewHeight = 0
         ''page
         If actualPageSizeHeight >= actualPageSizeWidth Then
-            calculateRation(preViewPageSizePortrait, CorelDraw.ActivePage.SizeHeight)
+            calculateRatio(preViewPageSizePortrait, CorelDraw.ActivePage.SizeHeight)
         Else
-            calculateRation(preViewPageSizeLandscape, CorelDraw.ActivePage.SizeWidth)
+            calculateRatio(preViewPageSizeLandscape, CorelDraw.ActivePage.SizeWidth)
         End If
         showPreviewPageSize()
         showpreview(True)
@@ -170,19 +170,19 @@ Partial Public Class DrawDialog
         startPreviewHeight = 0
         ''selection
         If actualPageSizeHeight >= actualPageSizeWidth Then
-            calculateRation(preViewPageSizePortrait, currentActiveSelection.SizeHeight)
+            calculateRatio(preViewPageSizePortrait, currentActiveSelection.SizeHeight)
         Else
-            calculateRation(preViewPageSizeLandscape, currentActiveSelection.SizeWidth)
+            calculateRatio(preViewPageSizeLandscape, currentActiveSelection.SizeWidth)
         End If
         showPreviewPageSize()
         showpreview(False)
     End Sub
     '------ Progress Indicator -----------------------------------------------------------------------------
-    Public Function showProgressInUI(ByVal Increment As Integer, ByVal Compleeted As Boolean)
-        ' The page capture adds 7+1+4+2+6+7+8 = 35 along the way and then 55 with Compleeted set.
+    Public Function showProgressInUI(ByVal Increment As Integer, ByVal Completed As Boolean)
+        ' The page capture adds 7+1+4+2+6+7+8 = 35 along the way and then 55 with Completed set.
         ' The final call sets Maximum directly, whatever the running total is.
         loadProgressBar.Value += Increment
-        If Compleeted Then
+        If Completed Then
             loadProgressBar.Value = loadProgressBar.Maximum
             ' The indicators are hidden only on completion. A cancelled or failed run leaves them
             ' visible at their last value.
@@ -331,7 +331,7 @@ Partial Public Class DrawDialog
         selectionIsReady = True
         Return True
     End Function
-    Private Sub Button_Click(sender As Object, e As RoutedEventArgs)
+    Private Sub cancelPreview_Click(sender As Object, e As RoutedEventArgs)
         ' CancelAsync is only requested while the worker is busy. Cancellation is then picked up
         ' at the next checkpoint in bw_DoWork.
         If Me.bw.IsBusy = True Then

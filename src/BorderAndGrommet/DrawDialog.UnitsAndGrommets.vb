@@ -19,7 +19,7 @@ Partial Public Class DrawDialog
     ''' </summary>
     Public Function setDocUnits()
         If CorelDraw.ActiveDocument.Rulers.HUnits = cdrUnit.cdrInch Then
-            currentmeMesurmentUnit = Border_and_Grommet_units(0)
+            currentMeasurementUnit = Border_and_Grommet_units(0)
             borderSizeUnits.Content = Border_and_Grommet_units(0)
             grommetSizeUnits.Content = Border_and_Grommet_units(0)
             marginFromPageUnits.Content = Border_and_Grommet_units(0)
@@ -34,7 +34,7 @@ Partial Public Class DrawDialog
             defaultNumOfGrommetsVertical = 3
             defaultNumOfGrommetsHorizontal = 3
         ElseIf CorelDraw.ActiveDocument.Rulers.HUnits = cdrUnit.cdrMillimeter Then
-            currentmeMesurmentUnit = Border_and_Grommet_units(3)
+            currentMeasurementUnit = Border_and_Grommet_units(3)
             borderSizeUnits.Content = Border_and_Grommet_units(3)
             grommetSizeUnits.Content = Border_and_Grommet_units(3)
             marginFromPageUnits.Content = Border_and_Grommet_units(3)
@@ -51,7 +51,7 @@ Partial Public Class DrawDialog
             defaultNumOfGrommetsVertical = 3
             defaultNumOfGrommetsHorizontal = 3
         ElseIf CorelDraw.ActiveDocument.Rulers.HUnits = cdrUnit.cdrCentimeter Then
-            currentmeMesurmentUnit = Border_and_Grommet_units(1)
+            currentMeasurementUnit = Border_and_Grommet_units(1)
             borderSizeUnits.Content = Border_and_Grommet_units(1)
             grommetSizeUnits.Content = Border_and_Grommet_units(1)
             marginFromPageUnits.Content = Border_and_Grommet_units(1)
@@ -75,7 +75,7 @@ Partial Public Class DrawDialog
                 CorelDraw.ActiveDocument.Rulers.HUnits = cdrUnit.cdrInch
                 CorelDraw.ActiveDocument.Rulers.VUnits = cdrUnit.cdrInch
 
-                currentmeMesurmentUnit = Border_and_Grommet_units(0)
+                currentMeasurementUnit = Border_and_Grommet_units(0)
                 borderSizeUnits.Content = Border_and_Grommet_units(0)
                 grommetSizeUnits.Content = Border_and_Grommet_units(0)
                 marginFromPageUnits.Content = Border_and_Grommet_units(0)
@@ -98,7 +98,7 @@ Partial Public Class DrawDialog
                 CorelDraw.ActiveDocument.Rulers.HUnits = cdrUnit.cdrMillimeter
                 CorelDraw.ActiveDocument.Rulers.VUnits = cdrUnit.cdrMillimeter
 
-                currentmeMesurmentUnit = Border_and_Grommet_units(3)
+                currentMeasurementUnit = Border_and_Grommet_units(3)
                 borderSizeUnits.Content = Border_and_Grommet_units(3)
                 grommetSizeUnits.Content = Border_and_Grommet_units(3)
                 marginFromPageUnits.Content = Border_and_Grommet_units(3)
@@ -127,7 +127,7 @@ Partial Public Class DrawDialog
         numOfGrommetsHorizontal.Text = defaultNumOfGrommetsHorizontal
         Return True
     End Function
-    Public Function calculateRation(ByVal previewSize As Double, ByVal pageSize As Double)
+    Public Function calculateRatio(ByVal previewSize As Double, ByVal pageSize As Double)
 
         If CorelDraw.ActiveDocument.Rulers.HUnits = cdrUnit.cdrInch Then
             calculatedRatio = previewSize / pageSize
@@ -464,7 +464,7 @@ Partial Public Class DrawDialog
                 ' slots.
                 Dim grommetArrayTopSide(numGrommetsHorizontal) As Ellipse
                 grommetsTopHolder.Height = grommetFinalSize
-                addGrommetMarkersHorisontal(grommetsTopHolder, grommetArrayTopSide, numGrommetsHorizontal, grommetFinalSize)
+                addGrommetMarkersHorizontal(grommetsTopHolder, grommetArrayTopSide, numGrommetsHorizontal, grommetFinalSize)
             End If
 
         ElseIf clickSource = "grommetsInBottom" Then
@@ -472,9 +472,9 @@ Partial Public Class DrawDialog
             If grommetsInBottomPressed Then
                 removeGrommetMarkers(grommetsBottomHolder)
             Else
-                Dim grommetArrayTopBottomSide(numGrommetsHorizontal) As Ellipse
+                Dim grommetArrayBottomSide(numGrommetsHorizontal) As Ellipse
                 grommetsBottomHolder.Height = grommetFinalSize
-                addGrommetMarkersHorisontal(grommetsBottomHolder, grommetArrayTopBottomSide, numGrommetsHorizontal, grommetFinalSize)
+                addGrommetMarkersHorizontal(grommetsBottomHolder, grommetArrayBottomSide, numGrommetsHorizontal, grommetFinalSize)
             End If
 
         ElseIf clickSource = "grommetsInLeft" Then
@@ -529,7 +529,7 @@ Partial Public Class DrawDialog
                 removeGrommetMarkers(grommetsTopHolder)
                 Dim grommetArrayTopSide(numGrommetsHorizontal) As Ellipse
                 grommetsTopHolder.Height = grommetFinalSize
-                addGrommetMarkersHorisontal(grommetsTopHolder, grommetArrayTopSide, numGrommetsHorizontal, grommetFinalSize)
+                addGrommetMarkersHorizontal(grommetsTopHolder, grommetArrayTopSide, numGrommetsHorizontal, grommetFinalSize)
             End If
 
             If grommetsInLeftPressed Then
@@ -543,7 +543,7 @@ Partial Public Class DrawDialog
                 removeGrommetMarkers(grommetsBottomHolder)
                 Dim grommetArrayBottomSide(numGrommetsHorizontal) As Ellipse
                 grommetsBottomHolder.Height = grommetFinalSize
-                addGrommetMarkersHorisontal(grommetsBottomHolder, grommetArrayBottomSide, numGrommetsHorizontal, grommetFinalSize)
+                addGrommetMarkersHorizontal(grommetsBottomHolder, grommetArrayBottomSide, numGrommetsHorizontal, grommetFinalSize)
             End If
 
             If grommetsInRightPressed Then

@@ -28,7 +28,7 @@ Partial Public Class DrawDialog
     Public currentPageName As String
     Public borderColorHex As String = "#000000"
     Public calculatedRatio As Double = 30
-    Public currentmeMesurmentUnit As String = ""
+    Public currentMeasurementUnit As String = ""
     Public previewborderSize As Double = 2
     Public previewGrommetSize As Double = 0.25
     Public previewMarginValue As Double = 2
@@ -44,7 +44,7 @@ Partial Public Class DrawDialog
     Public defaultNumOfGrommetsHorizontal As Integer = 0
     Public previewDisplayPageHeight As Double
     Public previewDisplayPageWidth As Double
-    Private pathToLanguageFolder As String = ""
+    Private pathToLanguageFile As String = ""
     Public spacingVerticalValid As Boolean = True
     Public spacingHorizontalValid As Boolean = True
     Public numGrommetsVertical As Integer
@@ -69,7 +69,7 @@ Partial Public Class DrawDialog
 
         ' The language file is opened from a fixed folder under CorelDRAW's language path. If the
         ' file is missing, XmlReader.Create throws here, before any label is filled.
-        pathToLanguageFolder = CorelDraw.Application.LanguagePath + "\Components\BorderandGrommet\StringData.xml"
+        pathToLanguageFile = CorelDraw.Application.LanguagePath + "\Components\BorderandGrommet\StringData.xml"
 
         '  Read in the language xml and build our strings from there
 
@@ -80,7 +80,7 @@ Partial Public Class DrawDialog
 
         'Think this needs to be within usings, 
         'so it's cleaned up properly afterwards
-        Using xmlTree As System.Xml.XmlReader = System.Xml.XmlReader.Create(pathToLanguageFolder)
+        Using xmlTree As System.Xml.XmlReader = System.Xml.XmlReader.Create(pathToLanguageFile)
 
             While xmlTree.Read
                 ' This moves to the next category element. When none is left, the reader reaches
@@ -254,7 +254,7 @@ Partial Public Class DrawDialog
         borderTypeComboBox.SelectedIndex = 0
         borderLabel.Content = Border_and_Grommet_title(0)
         grommetLabel.Content = Border_and_Grommet_title(1)
-        placmentLabel.Content = Border_and_Grommet_title(2)
+        placementLabel.Content = Border_and_Grommet_title(2)
 
         sourceAreaLabel.Content = Border_and_Grommet_title(4)
 
@@ -393,9 +393,9 @@ Partial Public Class DrawDialog
 
         ' calculate the ratio for the preview 
         If actualPageSizeHeight >= actualPageSizeWidth Then
-            calculateRation(preViewPageSizePortrait, pageSizeHeightNative)
+            calculateRatio(preViewPageSizePortrait, pageSizeHeightNative)
         Else
-            calculateRation(preViewPageSizeLandscape, pageSizeWidthNative)
+            calculateRatio(preViewPageSizeLandscape, pageSizeWidthNative)
         End If
 
         'Ensure the current page preview is generated after changing pages in CorelDRAW
@@ -428,7 +428,7 @@ Partial Public Class DrawDialog
         previewDisplayPageWidth = Math.Round(actualPageSizeWidth, 3, MidpointRounding.AwayFromZero)
         ' The height comes first, with label string 7, and the width second, with label string 6.
         ' Both use the same unit text.
-        previewDisplay.Content = Border_and_Grommet_label(7) & " " & previewDisplayPageHeight & " " & currentmeMesurmentUnit & ", " & Border_and_Grommet_label(6) & " " & previewDisplayPageWidth & " " & currentmeMesurmentUnit
+        previewDisplay.Content = Border_and_Grommet_label(7) & " " & previewDisplayPageHeight & " " & currentMeasurementUnit & ", " & Border_and_Grommet_label(6) & " " & previewDisplayPageWidth & " " & currentMeasurementUnit
 
         Return True
     End Function

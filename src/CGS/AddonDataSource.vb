@@ -5,11 +5,11 @@ Imports System.IO
 Namespace CGS
 Public Class Addon
     Public Sub New(ByVal app As Corel.Interop.VGCore.ICUIApplication)
-        app.RegisterDataSource("PrepAndStretchDatasource", New PrepAndStrechDatasourceFactory())
+        app.RegisterDataSource("PrepAndStretchDatasource", New PrepAndStretchDatasourceFactory())
     End Sub 'New
 End Class 'Addon
 
-Public Class PrepAndStrechDatasourceFactory
+Public Class PrepAndStretchDatasourceFactory
     Implements Corel.Interop.VGCore.ICUIDataSourceFactory
     Public Sub CreateDataSource(ByVal dataSourceName As String, ByVal proxy As Corel.Interop.VGCore.DataSourceProxy, ByRef ppVal As Object) Implements Corel.Interop.VGCore.ICUIDataSourceFactory.CreateDataSource
         ' A new data source is built on every request, and its constructor takes over
@@ -17,7 +17,7 @@ Public Class PrepAndStrechDatasourceFactory
         ppVal = New AddonDataSource(proxy)
     End Sub 'CreateDataSource
 
-End Class 'PrepAndStrechDatasourceFactory
+End Class 'PrepAndStretchDatasourceFactory
 
 ''' <summary>
 ''' AutoDual exposes the members to COM so the host can call them by name.
