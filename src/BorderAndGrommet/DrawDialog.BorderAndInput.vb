@@ -286,24 +286,24 @@ Partial Public Class DrawDialog
 
         ' Scale factor for the stretched type. Left and right images are flipped and scaled 15
         ' times horizontally, top and bottom vertically, and corners both ways.
-        Dim autSize As Double = 15
+        Dim stretchScale As Double = 15
 
         If borderTypeComboBox.SelectedIndex = 2 Then
-            Dim stretchValue As New System.Windows.Media.ScaleTransform(-autSize, 1)
+            Dim stretchValue As New System.Windows.Media.ScaleTransform(-stretchScale, 1)
             borderLeftImageHolder.RenderTransform = stretchValue
-            stretchValue = New System.Windows.Media.ScaleTransform(-autSize, 1)
+            stretchValue = New System.Windows.Media.ScaleTransform(-stretchScale, 1)
             borderRightImageHolder.RenderTransform = stretchValue
-            stretchValue = New System.Windows.Media.ScaleTransform(1, -autSize)
+            stretchValue = New System.Windows.Media.ScaleTransform(1, -stretchScale)
             borderTopImageHolder.RenderTransform = stretchValue
-            stretchValue = New System.Windows.Media.ScaleTransform(1, -autSize)
+            stretchValue = New System.Windows.Media.ScaleTransform(1, -stretchScale)
             borderBottomImageHolder.RenderTransform = stretchValue
-            stretchValue = New System.Windows.Media.ScaleTransform(-autSize, -autSize)
+            stretchValue = New System.Windows.Media.ScaleTransform(-stretchScale, -stretchScale)
             borderTopLeftImageHolder.RenderTransform = stretchValue
-            stretchValue = New System.Windows.Media.ScaleTransform(-autSize, -autSize)
+            stretchValue = New System.Windows.Media.ScaleTransform(-stretchScale, -stretchScale)
             borderTopRightImageHolder.RenderTransform = stretchValue
-            stretchValue = New System.Windows.Media.ScaleTransform(-autSize, -autSize)
+            stretchValue = New System.Windows.Media.ScaleTransform(-stretchScale, -stretchScale)
             borderBottomLeftImageHolder.RenderTransform = stretchValue
-            stretchValue = New System.Windows.Media.ScaleTransform(-autSize, -autSize)
+            stretchValue = New System.Windows.Media.ScaleTransform(-stretchScale, -stretchScale)
             borderBottomRightImageHolder.RenderTransform = stretchValue
         End If
         ' The mirrored type flips each image at its original size. Any other index leaves the

@@ -127,13 +127,13 @@ Partial Public Class DrawDialog
     ''' the border width, and mirroring it outward.
     ''' </summary>
     Public Function createborderStretch(unitAwareborderSize As Double)
-        Dim TopCS, borderTop, borderLeft, borderRight, BorderBottom As ShapeRange
-        Dim borderBSpare As Double = 0.0125
+        Dim borderTop, borderLeft, borderRight, borderBottom As ShapeRange
+        Dim stripDepth As Double = 0.0125
         Dim borderTL, borderBL, borderBR, borderTR As ShapeRange
         Dim BG As Shape
         ' This is the stretch factor that turns a 0.0125-deep strip into a full border. For
         ' example, a 0.5 border gives 0.5 / 0.0125 = 40.
-        Dim actualBorderToag As Double = unitAwareborderSize / borderBSpare
+        Dim stretchFactor As Double = unitAwareborderSize / stripDepth
 
         Dim borderFound As Boolean = False
 
@@ -199,21 +199,21 @@ Partial Public Class DrawDialog
         ' The group is copied once. Each crop consumes the current selection, and each Paste gives
         ' a fresh copy of the group for the next crop.
         CorelDraw.ActiveSelection.Copy()
-        TopCS = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, CorelDraw.ActivePage.SizeHeight - borderBSpare, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
+        borderBottom = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, CorelDraw.ActivePage.SizeHeight - stripDepth, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
         CorelDraw.ActiveLayer.Paste()
-        borderTop = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, 0, CorelDraw.ActivePage.SizeWidth, borderBSpare)
+        borderTop = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, 0, CorelDraw.ActivePage.SizeWidth, stripDepth)
         CorelDraw.ActiveLayer.Paste()
-        borderLeft = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, 0, borderBSpare, CorelDraw.ActivePage.SizeHeight)
+        borderLeft = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, 0, stripDepth, CorelDraw.ActivePage.SizeHeight)
         CorelDraw.ActiveLayer.Paste()
-        borderRight = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", CorelDraw.ActivePage.SizeWidth - borderBSpare, 0, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
+        borderRight = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", CorelDraw.ActivePage.SizeWidth - stripDepth, 0, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
         CorelDraw.ActiveLayer.Paste()
-        BorderBottom = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, CorelDraw.ActivePage.SizeHeight - borderBSpare, borderBSpare, CorelDraw.ActivePage.SizeHeight)
+        borderBL = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, CorelDraw.ActivePage.SizeHeight - stripDepth, stripDepth, CorelDraw.ActivePage.SizeHeight)
         CorelDraw.ActiveLayer.Paste()
-        borderBR = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", CorelDraw.ActivePage.SizeWidth - borderBSpare, CorelDraw.ActivePage.SizeHeight - borderBSpare, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
+        borderBR = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", CorelDraw.ActivePage.SizeWidth - stripDepth, CorelDraw.ActivePage.SizeHeight - stripDepth, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
         CorelDraw.ActiveLayer.Paste()
-        borderTL = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, 0, borderBSpare, borderBSpare)
+        borderTL = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, 0, stripDepth, stripDepth)
         CorelDraw.ActiveLayer.Paste()
-        borderTR = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", CorelDraw.ActivePage.SizeWidth - borderBSpare, 0, CorelDraw.ActivePage.SizeWidth, borderBSpare)
+        borderTR = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", CorelDraw.ActivePage.SizeWidth - stripDepth, 0, CorelDraw.ActivePage.SizeWidth, stripDepth)
 
 
         ' All strips are cut before the resize, because the crop rectangles use the original page
@@ -223,45 +223,45 @@ Partial Public Class DrawDialog
         ' The reference point is set before each Stretch so the strip grows away from the page
         ' edge it was cut from.
         CorelDraw.ActiveDocument.ReferencePoint = cdrReferencePoint.cdrBottomMiddle
-        TopCS.Stretch(1, actualBorderToag)
-        TopCS.Move(0, borderBSpare)
-        TopCS.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipVertical)
+        borderBottom.Stretch(1, stretchFactor)
+        borderBottom.Move(0, stripDepth)
+        borderBottom.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipVertical)
 
         CorelDraw.ActiveDocument.ReferencePoint = cdrReferencePoint.cdrTopMiddle
-        borderTop.Stretch(1, actualBorderToag)
-        borderTop.Move(0, -borderBSpare)
+        borderTop.Stretch(1, stretchFactor)
+        borderTop.Move(0, -stripDepth)
         borderTop.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipVertical)
 
         CorelDraw.ActiveDocument.ReferencePoint = cdrReferencePoint.cdrMiddleRight
-        borderLeft.Stretch(actualBorderToag, 1)
-        borderLeft.Move(-borderBSpare, 0)
+        borderLeft.Stretch(stretchFactor, 1)
+        borderLeft.Move(-stripDepth, 0)
         borderLeft.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipHorizontal)
 
         CorelDraw.ActiveDocument.ReferencePoint = cdrReferencePoint.cdrMiddleLeft
-        borderRight.Stretch(actualBorderToag, 1)
-        borderRight.Move(borderBSpare, 0)
+        borderRight.Stretch(stretchFactor, 1)
+        borderRight.Move(stripDepth, 0)
         borderRight.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipHorizontal)
 
         CorelDraw.ActiveDocument.ReferencePoint = cdrReferencePoint.cdrBottomRight
         ' Corner pieces get a single-argument Stretch, so they scale in both directions around the
         ' inner corner.
-        BorderBottom.Stretch(actualBorderToag)
-        BorderBottom.Move(-borderBSpare, borderBSpare)
-        BorderBottom.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipBoth)
+        borderBL.Stretch(stretchFactor)
+        borderBL.Move(-stripDepth, stripDepth)
+        borderBL.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipBoth)
 
         CorelDraw.ActiveDocument.ReferencePoint = cdrReferencePoint.cdrBottomLeft
-        borderBR.Stretch(actualBorderToag)
-        borderBR.Move(borderBSpare, borderBSpare)
+        borderBR.Stretch(stretchFactor)
+        borderBR.Move(stripDepth, stripDepth)
         borderBR.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipBoth)
 
         CorelDraw.ActiveDocument.ReferencePoint = cdrReferencePoint.cdrTopRight
-        borderTL.Stretch(actualBorderToag)
-        borderTL.Move(-borderBSpare, -borderBSpare)
+        borderTL.Stretch(stretchFactor)
+        borderTL.Move(-stripDepth, -stripDepth)
         borderTL.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipBoth)
 
         CorelDraw.ActiveDocument.ReferencePoint = cdrReferencePoint.cdrTopLeft
-        borderTR.Stretch(actualBorderToag)
-        borderTR.Move(borderBSpare, -borderBSpare)
+        borderTR.Stretch(stretchFactor)
+        borderTR.Move(stripDepth, -stripDepth)
         borderTR.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipBoth)
 
         Return True
@@ -276,7 +276,7 @@ Partial Public Class DrawDialog
     Public Function createborderMirror(unitAwareborderSize As Double)
 
         Dim BorderFound As Boolean = False
-        Dim TopCS, borderTop, borderLeft, borderRight, borderBottom As ShapeRange
+        Dim borderTop, borderLeft, borderRight, borderBottom As ShapeRange
         Dim borderTopLeft, borderBottomRight, borderTopRight, borderBottomLeft As ShapeRange
         Dim BG As Shape
 
@@ -329,7 +329,7 @@ Partial Public Class DrawDialog
         CorelDraw.ActiveSelection.Copy()
         ' Each strip is as deep as the border. For example, with a border of 1, a 1-deep strip at
         ' the top is moved up 1 and flipped, so the edge artwork meets its own reflection.
-        TopCS = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, CorelDraw.ActivePage.SizeHeight - unitAwareborderSize, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
+        borderBottom = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, CorelDraw.ActivePage.SizeHeight - unitAwareborderSize, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
         CorelDraw.ActiveLayer.Paste()
         borderTop = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, 0, CorelDraw.ActivePage.SizeWidth, unitAwareborderSize)
         CorelDraw.ActiveLayer.Paste()
@@ -337,7 +337,7 @@ Partial Public Class DrawDialog
         CorelDraw.ActiveLayer.Paste()
         borderRight = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", CorelDraw.ActivePage.SizeWidth - unitAwareborderSize, 0, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
         CorelDraw.ActiveLayer.Paste()
-        borderBottom = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, CorelDraw.ActivePage.SizeHeight - unitAwareborderSize, unitAwareborderSize, CorelDraw.ActivePage.SizeHeight)
+        borderBottomLeft = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", 0, CorelDraw.ActivePage.SizeHeight - unitAwareborderSize, unitAwareborderSize, CorelDraw.ActivePage.SizeHeight)
         CorelDraw.ActiveLayer.Paste()
         borderBottomRight = CorelDraw.ActiveSelection.CustomCommand("Crop", "CropRectArea", CorelDraw.ActivePage.SizeWidth - unitAwareborderSize, CorelDraw.ActivePage.SizeHeight - unitAwareborderSize, CorelDraw.ActivePage.SizeWidth, CorelDraw.ActivePage.SizeHeight)
         CorelDraw.ActiveLayer.Paste()
@@ -347,8 +347,8 @@ Partial Public Class DrawDialog
 
         ' The resize happens after every crop, for the same reason as in the stretch border.
         resizePage(unitAwareborderSize)
-        TopCS.Move(0, unitAwareborderSize)
-        TopCS.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipVertical)
+        borderBottom.Move(0, unitAwareborderSize)
+        borderBottom.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipVertical)
         borderTop.Move(0, -unitAwareborderSize)
         borderTop.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipVertical)
 
@@ -358,8 +358,8 @@ Partial Public Class DrawDialog
         borderRight.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipHorizontal)
 
 
-        borderBottom.Move(-unitAwareborderSize, unitAwareborderSize)
-        borderBottom.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipBoth)
+        borderBottomLeft.Move(-unitAwareborderSize, unitAwareborderSize)
+        borderBottomLeft.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipBoth)
 
         borderBottomRight.Move(unitAwareborderSize, unitAwareborderSize)
         borderBottomRight.Flip(Corel.Interop.VGCore.cdrFlipAxes.cdrFlipBoth)
@@ -393,11 +393,11 @@ Partial Public Class DrawDialog
     ''' Builds one grommet mark on the grommet layer and returns it as a named group.
     ''' </summary>
     Public Function createGrommet(G_size As Double)
-        Dim GG As VGCore.Shape
+        Dim outerDisc As VGCore.Shape
         Dim G_margin As VGCore.Shape
         Dim hole As VGCore.Shape
-        Dim Gline As VGCore.Shape
-        Dim vcutA As VGCore.Shape
+        Dim horizontalBar As VGCore.Shape
+        Dim verticalBar As VGCore.Shape
         Dim cross As VGCore.Shape
         Dim finalGrommet As VGCore.Shape
         Dim layerFound As Boolean = False
@@ -422,9 +422,9 @@ Partial Public Class DrawDialog
 
         ' The outer disc has radius 0.5 * G_size. The margin ring uses 0.45 and the hole uses
         ' 0.35. For example, G_size 0.5 gives radii 0.25, 0.225 and 0.175.
-        GG = CorelDraw.ActiveLayer.CreateEllipse2(G_size * 0.5, G_size * 0.5, G_size * 0.5, G_size * 0.5)
-        GG.Style.StringAssign("{""fill"":{""type"":""1"",""secondaryColor"":""CMYK,USER,0,0,0,0,100,00000000-0000-0000-0000-000000000000"",""primaryColor"":""REGCOLOR,USER,0,00000000-0000-0000-0000-000000000000"",""overprint"":""0"",""screenSpec"":""0,0,45000000,60,0""},""outline"":{""color"":""CMYK,USER,0,0,0,100,100,00000000-0000-0000-0000-000000000000"",""width"":""0""},""transparency"":{}}")
-        GG.Outline.SetNoOutline()
+        outerDisc = CorelDraw.ActiveLayer.CreateEllipse2(G_size * 0.5, G_size * 0.5, G_size * 0.5, G_size * 0.5)
+        outerDisc.Style.StringAssign("{""fill"":{""type"":""1"",""secondaryColor"":""CMYK,USER,0,0,0,0,100,00000000-0000-0000-0000-000000000000"",""primaryColor"":""REGCOLOR,USER,0,00000000-0000-0000-0000-000000000000"",""overprint"":""0"",""screenSpec"":""0,0,45000000,60,0""},""outline"":{""color"":""CMYK,USER,0,0,0,100,100,00000000-0000-0000-0000-000000000000"",""width"":""0""},""transparency"":{}}")
+        outerDisc.Outline.SetNoOutline()
 
         G_margin = CorelDraw.ActiveLayer.CreateEllipse2(G_size * 0.45, G_size * 0.45, G_size * 0.45, G_size * 0.45)
         G_margin.Fill.UniformColor.RegistrationAssign()
@@ -436,23 +436,23 @@ Partial Public Class DrawDialog
         hole.Outline.SetNoOutline()
         ' The smaller circles are created off-centre, so they are aligned to the outer disc to
         ' become concentric.
-        G_margin.AlignToShape(cdrAlignType.cdrAlignHCenter Or cdrAlignType.cdrAlignVCenter, GG)
-        hole.AlignToShape(cdrAlignType.cdrAlignHCenter Or cdrAlignType.cdrAlignVCenter, GG)
+        G_margin.AlignToShape(cdrAlignType.cdrAlignHCenter Or cdrAlignType.cdrAlignVCenter, outerDisc)
+        hole.AlignToShape(cdrAlignType.cdrAlignHCenter Or cdrAlignType.cdrAlignVCenter, outerDisc)
 
         ' This bar is 0.8 * G_size long and 0.1 * G_size thick. A copy rotated by 90 degrees is
         ' welded to it to form the centre cross.
-        Gline = CorelDraw.ActiveLayer.CreateRectangle(G_size * 0.8, 0, 0, G_size * 0.1)
-        Gline.Fill.UniformColor.RegistrationAssign()
-        Gline.Outline.SetNoOutline()
-        vcutA = Gline.Duplicate()
-        vcutA.Rotate(90)
-        cross = vcutA.Weld(Gline, True, True)
+        horizontalBar = CorelDraw.ActiveLayer.CreateRectangle(G_size * 0.8, 0, 0, G_size * 0.1)
+        horizontalBar.Fill.UniformColor.RegistrationAssign()
+        horizontalBar.Outline.SetNoOutline()
+        verticalBar = horizontalBar.Duplicate()
+        verticalBar.Rotate(90)
+        cross = verticalBar.Weld(horizontalBar, True, True)
         ' After the weld only the welded cross is kept, so both source bars are deleted.
-        Gline.Delete()
-        vcutA.Delete()
-        cross.AlignToShape(cdrAlignType.cdrAlignHCenter Or cdrAlignType.cdrAlignVCenter, GG)
+        horizontalBar.Delete()
+        verticalBar.Delete()
+        cross.AlignToShape(cdrAlignType.cdrAlignHCenter Or cdrAlignType.cdrAlignVCenter, outerDisc)
         cross.AddToSelection()
-        GG.AddToSelection()
+        outerDisc.AddToSelection()
         G_margin.AddToSelection()
         hole.AddToSelection()
         ' Grouping keeps the cross and circles together, so each grommet moves as one piece. The
