@@ -16,8 +16,6 @@ Partial Public Class DrawDialog
         ' gHorz sets how many grommets go on the top and bottom rows, and gVert how many go on the
         ' left and right rows.
         gVert = numGrommetsVertical
-        gVert = numGrommetsVertical
-        gHorz = numGrommetsHorizontal
         gHorz = numGrommetsHorizontal
 
         If grommetsInBottomPressed Then

@@ -192,8 +192,6 @@ Partial Public Class DrawDialog
     End Function
     '------ Backround Worker Methods -----------------------------------------------------------------------
     Private Sub bw_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
-        Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
-
         ' A cancel request only sets e.Cancel at each checkpoint. The following steps still run,
         ' so the command group is always closed and undone.
         If (Me.bw.CancellationPending = True) Then

@@ -357,10 +357,9 @@ Partial Public Class DrawDialog
 
     Public Function updateGrommets(ByVal clickSource As String)
 
-        Dim Validate As Boolean = False
         ' IsChecked is a nullable Boolean. Only an unchecked box returns here; an indeterminate
         ' state compares as Nothing and drawing continues.
-        If EnableGrommets.IsChecked = Validate Then
+        If EnableGrommets.IsChecked = False Then
             Return False
         End If
 

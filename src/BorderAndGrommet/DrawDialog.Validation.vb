@@ -229,16 +229,11 @@ Partial Public Class DrawDialog
     ''' </summary>
     Public Function numOfGrommetsBasedOnDistance(ByVal distanceNative As Double, pageSideSize As Double)
 
-        Dim distanceOriginal As Double
         Dim result As Integer = 0
         Dim tempResult As Integer = 0
         Dim borderMargin As Double = 0.0
         Dim grommetIntoPageMargin As Double = 0.0
         Dim distance As Double = 0.0
-
-        distanceOriginal = 0.0
-
-        distanceOriginal = distanceNative
 
         If validateDecimalNumber(marginFromPage, False) Then
 
@@ -261,7 +256,7 @@ Partial Public Class DrawDialog
         distance = pageSideSize + borderMargin - grommetIntoPageMargin
 
         ' Returns 0 when the usable length is shorter than one spacing.
-        If distance < distanceOriginal Then
+        If distance < distanceNative Then
 
             Return result
 
@@ -269,7 +264,7 @@ Partial Public Class DrawDialog
 
             ' Only whole intervals count, so the spacing is never below the one asked for. For
             ' example, 37 / 4 = 9.25 becomes 9, and 1.6 becomes 1.
-            tempResult = Math.Floor(distance / distanceOriginal)
+            tempResult = Math.Floor(distance / distanceNative)
 
             ' Fewer than two intervals gives no usable row, so the result is 0.
             If tempResult < 2 Then
@@ -278,7 +273,7 @@ Partial Public Class DrawDialog
             Else
 
                 'this step should return grommet per side
-                result = Convert.ToInt32(Math.Round(tempResult) + 1)
+                result = tempResult + 1
 
             End If
 

@@ -73,7 +73,6 @@ Partial Public Class DrawDialog
 
         '  Read in the language xml and build our strings from there
 
-        Dim category As String
         ' This one subtree reader is reused for each matched category. It is closed after each one
         ' so the outer reader can continue.
         Dim ssr As XmlReader
@@ -324,7 +323,6 @@ Partial Public Class DrawDialog
         grommetsInRight.ToolTip = Border_and_Grommet_Internals(4) + System.Environment.NewLine + Border_and_Grommet_Tooltip(17)
         '  Get the page size and base preview size from the page 
         Dim hasLayer As Boolean = False
-        Dim pageProcessed As Boolean
 
         ' The layers are scanned from the top index downward for a layer named with title string
         ' 3. The scan stops at the first match.

@@ -155,7 +155,7 @@ Public Class AddonDataSource
             NotifyPropertyChanged("MaxborderSize")
         End Set
     End Property
-    Dim m_Enableborder As Double
+    Dim m_Enableborder As Boolean
     Public Property Enableborder() As Boolean
         Get
             Return m_Enableborder
