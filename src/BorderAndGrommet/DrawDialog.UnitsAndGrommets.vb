@@ -154,25 +154,25 @@ Partial Public Class DrawDialog
             ' The white rectangle is placed behind the selection so that empty areas are white in
             ' the frozen copy. It is deleted once the lens is frozen, so it never stays in the
             ' document.
-            Dim createDragRectangle As Shape = CorelDraw.ActiveLayer.CreateRectangle(Left, Top, Right, Bottom, 0, 0, 0, 0)
-            createDragRectangle.Fill.UniformColor.RGBAssign(255, 255, 255)
-            createDragRectangle.Outline.SetNoOutline()
-            currentActiveSelection.OrderFrontOf(createDragRectangle)
+            Dim tempRectangle As Shape = CorelDraw.ActiveLayer.CreateRectangle(Left, Top, Right, Bottom, 0, 0, 0, 0)
+            tempRectangle.Fill.UniformColor.RGBAssign(255, 255, 255)
+            tempRectangle.Outline.SetNoOutline()
+            currentActiveSelection.OrderFrontOf(tempRectangle)
 
-            Dim createRectangle As Shape = CorelDraw.ActiveLayer.CreateRectangle(Left, Top, Right, Bottom, 0, 0, 0, 0)
-            createRectangle.Fill.ApplyNoFill()
-            createRectangle.Outline.SetNoOutline()
+            Dim imageRectangle As Shape = CorelDraw.ActiveLayer.CreateRectangle(Left, Top, Right, Bottom, 0, 0, 0, 0)
+            imageRectangle.Fill.ApplyNoFill()
+            imageRectangle.Outline.SetNoOutline()
 
             ' A magnify lens at factor 1.0 keeps content at its original scale. Freezing it turns
             ' what lies under the rectangle into a static copy inside the rectangle's shape.
-            Dim addCrop As EffectLens = createRectangle.CreateLens(cdrLensType.cdrLensMagnify, 1.0#, Nothing, Nothing, cdrFountainFillBlendType.cdrDirectFountainFillBlend).Lens
-            addCrop.RemoveFace = False
-            addCrop.Freeze()
-            addCrop = Nothing
+            Dim magnifyLens As EffectLens = imageRectangle.CreateLens(cdrLensType.cdrLensMagnify, 1.0#, Nothing, Nothing, cdrFountainFillBlendType.cdrDirectFountainFillBlend).Lens
+            magnifyLens.RemoveFace = False
+            magnifyLens.Freeze()
+            magnifyLens = Nothing
 
             'delete the white rectangle
-            createDragRectangle.Delete()
-            createRectangle.Visible = False
+            tempRectangle.Delete()
+            imageRectangle.Visible = False
             ' ExportBitmap gets 0 for width and height and 25 for both resolutions, so pixel size
             ' follows from the exported size at 25 dpi. For example, a 48 by 24 inch area gives
             ' about 1200 by 600 pixels.
@@ -180,7 +180,7 @@ Partial Public Class DrawDialog
             ep.Finish()
 
 
-            createRectangle.Delete()
+            imageRectangle.Delete()
         Else
             ' New shapes go on the active layer, so the lens rectangle below is created on
             ' TempLayer.
@@ -201,20 +201,20 @@ Partial Public Class DrawDialog
             Next
 
 
-            Dim createRectangle As Shape = CorelDraw.ActiveLayer.CreateRectangle(Left, Top, Right, Bottom, 0, 0, 0, 0)
+            Dim imageRectangle As Shape = CorelDraw.ActiveLayer.CreateRectangle(Left, Top, Right, Bottom, 0, 0, 0, 0)
 
-            createRectangle.Fill.ApplyNoFill()
-            createRectangle.Outline.SetNoOutline()
+            imageRectangle.Fill.ApplyNoFill()
+            imageRectangle.Outline.SetNoOutline()
 
-            Dim addCrop As EffectLens = createRectangle.CreateLens(cdrLensType.cdrLensMagnify, 1.0#, Nothing, Nothing, cdrFountainFillBlendType.cdrDirectFountainFillBlend).Lens
-            addCrop.RemoveFace = False
-            addCrop.Freeze()
-            addCrop = Nothing
+            Dim magnifyLens As EffectLens = imageRectangle.CreateLens(cdrLensType.cdrLensMagnify, 1.0#, Nothing, Nothing, cdrFountainFillBlendType.cdrDirectFountainFillBlend).Lens
+            magnifyLens.RemoveFace = False
+            magnifyLens.Freeze()
+            magnifyLens = Nothing
 
             Dim ep = CorelDraw.ActiveDocument.ExportBitmap(tmpFilePath, cdrFilter.cdrPNG, cdrExportRange.cdrSelection, cdrImageType.cdrRGBColorImage, 0, 0, 25, 25, cdrAntiAliasingType.cdrNoAntiAliasing, False, False, False, False, cdrCompressionType.cdrCompressionJPEG)
             ep.Finish()
 
-            createRectangle.Delete()
+            imageRectangle.Delete()
         End If
 
         Return True
